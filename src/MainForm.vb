@@ -456,7 +456,7 @@ Public Class MainForm
             ElseIf mtmp = "L" Then
                 'デフォルト音長
                 p = 3
-                len1 = 0
+                len0 = 0
             ElseIf mtmp = "O" Then
                 'オクターブ
                 p = 8
@@ -493,7 +493,7 @@ Public Class MainForm
                     len0 = (len0 * 10) + "0123456789".IndexOf(mtmp)
                 ElseIf p = 8 Then
                     'オクターブ
-                    oct = ("01234567").IndexOf(mtmp) + 1
+                    oct = ("01234567").IndexOf(mtmp)
                     If oct < 0 Or oct > 8 Then
                         oct = 4
                     End If
