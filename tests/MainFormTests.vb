@@ -72,41 +72,41 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub LoadMml_ReadsShiftJisFile()
-        Dim file As String = FreshPath(".mml")
-        System.IO.File.WriteAllText(file, "ドレミ", ShiftJis)
+        Dim fileName As String = FreshPath(".mml")
+        File.WriteAllText(fileName, "ドレミ", ShiftJis)
         Using form As New MainForm()
             form.Show()
-            AnswerFileDialog(file)
+            AnswerFileDialog(fileName)
             form.LoadBtn.PerformClick()
             Assert.Equal("ドレミ", form.MMLText.Text)
-            Assert.Equal(file, form.mmlFileName)
+            Assert.Equal(fileName, form.mmlFileName)
         End Using
     End Sub
 
     <Fact>
     Public Sub SaveMml_WritesShiftJisFile()
-        Dim file As String = FreshPath(".mml")
+        Dim fileName As String = FreshPath(".mml")
         Using form As New MainForm()
             form.Show()
             form.MMLText.Text = "ドレミ"
-            AnswerFileDialog(file)
+            AnswerFileDialog(fileName)
             form.SaveBtn.PerformClick()
-            Assert.Equal("ドレミ" & Environment.NewLine, System.IO.File.ReadAllText(file, ShiftJis))
-            Assert.Equal(file, form.mmlFileName)
+            Assert.Equal("ドレミ" & Environment.NewLine, File.ReadAllText(fileName, ShiftJis))
+            Assert.Equal(fileName, form.mmlFileName)
         End Using
     End Sub
 
     <Fact>
     Public Sub SaveTone_WritesShiftJisFile()
-        Dim file As String = FreshPath(".txt")
+        Dim fileName As String = FreshPath(".txt")
         Using form As New MainForm()
             form.Show()
             form.MMLText.Text = "C"
             form.MakeToneSketch.PerformClick()
-            AnswerFileDialog(file)
+            AnswerFileDialog(fileName)
             form.SaveTone.PerformClick()
             Assert.Contains("//チャイム演奏", form.ToneText.Text)
-            Assert.Equal(form.ToneText.Text & Environment.NewLine, System.IO.File.ReadAllText(file, ShiftJis))
+            Assert.Equal(form.ToneText.Text & Environment.NewLine, File.ReadAllText(fileName, ShiftJis))
         End Using
     End Sub
 
