@@ -319,7 +319,11 @@ Public Class MainForm
             ' are not in this list, so they still change that pending note. LF is ignored, which
             ' is harmless because CR has already reset the state.
             If mtmp = " " Or mtmp = vbCr Or "<>=TLOABCDEFGR".IndexOf(mtmp) >= 0 Then
-                p = 0
+                ' After a sign or "=" with no note before it (p 4, 5 or 7), note letters set the
+                ' key signature, so p is kept for them until the next separator.
+                If "CDEFGAB".IndexOf(mtmp) < 0 Or (p <> 4 And p <> 5 And p <> 7) Then
+                    p = 0
+                End If
                 len1 = len0
                 ' ToneData is a Structure, so Add stores a copy, and resetting md afterwards does
                 ' not touch the stored entry.
@@ -389,7 +393,7 @@ Public Class MainForm
                 End If
             ElseIf mtmp = "&" Then
                 'タイ
-                If p = 1 Then
+                If p = 1 Or p = 6 Then
                     md.opt = 2
                 End If
             ElseIf mtmp = "R" Then
@@ -460,9 +464,9 @@ Public Class MainForm
             ElseIf mtmp = "O" Then
                 'オクターブ
                 p = 8
-            ElseIf mtmp = "." And p = 1 Then
+            ElseIf mtmp = "." And (p = 1 Or p = 6) Then
                 ' 付点
-                len1 = len1 + (len1 / 2)
+                md.len = md.len + (md.len / 2)
             ElseIf "0123456789".IndexOf(mtmp) >= 0 Then
                 If p = 1 Then
                     p = 6
@@ -529,13 +533,13 @@ Public Class MainForm
             ElseIf md.opt = 2 Then
                 'タイ
                 Dim ml0 As ToneData = mData(i + 1)
-                ' A tie merges only with an identical following pitch. Skipping i makes the loop
-                ' pass over the entry that was merged in.
+                ' A tie merges only with an identical following pitch; otherwise the note is written
+                ' as it is. Skipping i makes the loop pass over the entry that was merged in.
                 If ml0.tone = md.tone Then
                     md.len = ml0.len + md.len
-                    md.opt = 0
                     i += 1
                 End If
+                md.opt = 0
             End If
             If md.opt = 0 Then
                 vl += "{" + Str(md.tone).Trim + "," + Str(md.len).Trim + "}, "
