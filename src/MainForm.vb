@@ -152,8 +152,8 @@ Public Class MainForm
         If ofd.ShowDialog() = DialogResult.OK Then
             mmlFileName = ofd.FileName
             '読み込むファイル名を表示することが可能
-            Dim f As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
-            Dim ss As String = System.IO.File.ReadAllText(ofd.FileName, f)
+            Dim sjis As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
+            Dim ss As String = System.IO.File.ReadAllText(ofd.FileName, sjis)
             MMLText.Text = ss
         End If
     End Sub
@@ -181,9 +181,9 @@ Public Class MainForm
             '選択したファイル名を表示する
             mmlFileName = sfd.FileName
             'mmlを保管するファイルを表示
-            Dim f As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
+            Dim sjis As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
             ' False overwrites the file. WriteLine adds a trailing CRLF.
-            Dim sw As New StreamWriter(mmlFileName, False, f)
+            Dim sw As New StreamWriter(mmlFileName, False, sjis)
             '書き込む
             sw.WriteLine(MMLText.Text)
             '閉じる
@@ -251,10 +251,10 @@ Public Class MainForm
         If sfd.ShowDialog() = DialogResult.OK Then
             '選択したファイル名を表示する
             mmlFileName = sfd.FileName
-            Dim f As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
+            Dim sjis As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
             ' mmlFileName is reused here, so Save MML will then offer this tone file's name as its
             ' default.
-            Dim sw As New StreamWriter(mmlFileName, False, f)
+            Dim sw As New StreamWriter(mmlFileName, False, sjis)
             '書き込む
             sw.WriteLine(ToneText.Text)
             '閉じる
@@ -294,9 +294,9 @@ Public Class MainForm
 
         Dim mtmp As String
         Dim ttmp As String
-        Dim syaku As Integer = 120
+        Dim tempo As Integer = 120
         Dim oct As Integer = 4
-        Dim len As Integer
+        Dim noteOct As Integer
         ' len0 is the default length and len1 is the current note's length. len1 is reset to len0
         ' at every separator.
         Dim len0 As Integer = 4
@@ -360,13 +360,13 @@ Public Class MainForm
                     ' moves up an octave: B at octave 4 becomes C5 = 523.
                     fs = toneS(fs)
                     'オクターブの値を取る
-                    len = oct
+                    noteOct = oct
                     If fs = "C" Then
-                        len += 1
+                        noteOct += 1
                     End If
                     ' Str puts a leading space before positive numbers, and Trim removes it so the
                     ' key reads "C5", not "C 5".
-                    ttmp = fs + Str(len).Trim
+                    ttmp = fs + Str(noteOct).Trim
                     ' A name missing from the table gives Nothing, which becomes 0 and plays as a
                     ' rest.
                     md.tone = tone(ttmp)
@@ -379,11 +379,11 @@ Public Class MainForm
                     ' C flattened wraps to B of the octave below.
                     fs = toneF(fs)
                     'オクターブの値を取る
-                    len = oct
+                    noteOct = oct
                     If fs = "B" Then
-                        len -= 1
+                        noteOct -= 1
                     End If
-                    ttmp = fs + Str(len).Trim
+                    ttmp = fs + Str(noteOct).Trim
                     md.tone = tone(ttmp)
                 End If
             ElseIf mtmp = "^" Then
@@ -405,13 +405,13 @@ Public Class MainForm
                     ' Duration in ms is 240000 / tempo / length. For example, T120 with length 4
                     ' gives 500 and length 8 gives 250. The result is rounded to Integer, so
                     ' 240000 / 120 / 3 = 666.67 becomes 667.
-                    md.len = (1000 * 4 * 60 / syaku / len1)
+                    md.len = (1000 * 4 * 60 / tempo / len1)
                 Else
-                    md.len = (1000 * 4 * 60 / syaku / len0)
+                    md.len = (1000 * 4 * 60 / tempo / len0)
                 End If
                 md.isSet = True
             ElseIf "CDEFGAB".IndexOf(mtmp) >= 0 Then
-                len = oct
+                noteOct = oct
                 If p = 6 Then
                 ElseIf p = 0 Then
                     p = 1
@@ -420,25 +420,25 @@ Public Class MainForm
                     If fsm(i0) = 2 Then
                         mtmp = toneS(mtmp)
                         If mtmp = "C" Then
-                            len += 1
+                            noteOct += 1
                         End If
                     ElseIf fsm(i0) = 0 Then
                         mtmp = toneF(mtmp)
                         If mtmp = "B" Then
-                            len -= 1
+                            noteOct -= 1
                         End If
 
                     End If
                     fs = mtmp
 
-                    ttmp = fs + Str(len).Trim
+                    ttmp = fs + Str(noteOct).Trim
 
                     md = New ToneData
                     md.tone = tone(ttmp)
                     If len1 <> 0 Then
-                        md.len = (1000 * 4 * 60 / syaku / len1)
+                        md.len = (1000 * 4 * 60 / tempo / len1)
                     Else
-                        md.len = (1000 * 4 * 60 / syaku / len0)
+                        md.len = (1000 * 4 * 60 / tempo / len0)
                     End If
                     md.isSet = True
                 ElseIf p = 4 Then
@@ -456,7 +456,7 @@ Public Class MainForm
                 p = 2
                 ' T must be followed by digits. Otherwise the tempo stays 0, the next duration
                 ' divides by zero, and conversion to Integer throws.
-                syaku = 0
+                tempo = 0
             ElseIf mtmp = "L" Then
                 'デフォルト音長
                 p = 3
@@ -476,7 +476,7 @@ Public Class MainForm
                     If len1 = 0 Then
                         ' 無音(廃止)
                     Else
-                        Dim t As Integer = 1000 * 4 * 60 / syaku / len1
+                        Dim t As Integer = 1000 * 4 * 60 / tempo / len1
                         md.len = t
                     End If
                 ElseIf p = 6 Then
@@ -486,12 +486,12 @@ Public Class MainForm
                     If len1 = 0 Then
                         ' 無音(廃止)
                     Else
-                        Dim t As Integer = 1000 * 4 * 60 / syaku / len1
+                        Dim t As Integer = 1000 * 4 * 60 / tempo / len1
                         md.len = t
                     End If
                 ElseIf p = 2 Then
                     'テンポ
-                    syaku = (syaku * 10) + "0123456789".IndexOf(mtmp)
+                    tempo = (tempo * 10) + "0123456789".IndexOf(mtmp)
                 ElseIf p = 3 Then
                     'デフォルト音長
                     len0 = (len0 * 10) + "0123456789".IndexOf(mtmp)
