@@ -153,8 +153,7 @@ Public Class MainForm
             mmlFileName = ofd.FileName
             '読み込むファイル名を表示することが可能
             Dim sjis As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
-            Dim ss As String = System.IO.File.ReadAllText(ofd.FileName, sjis)
-            MMLText.Text = ss
+            MMLText.Text = System.IO.File.ReadAllText(ofd.FileName, sjis)
         End If
     End Sub
 
@@ -193,9 +192,7 @@ Public Class MainForm
     End Sub
 
     Private Sub MakeToneData_Click(sender As Object, e As EventArgs) Handles MakeToneData.Click
-        Dim ret As String
-        ret = makeTone(MMLText.Text)
-        ToneText.Text = ret
+        ToneText.Text = makeTone(MMLText.Text)
     End Sub
 
     Private Sub MakeToneSketch_Click(sender As Object, e As EventArgs) Handles MakeToneSketch.Click
@@ -266,7 +263,7 @@ Public Class MainForm
     ''' Parses MML text into a C array initializer of {frequency Hz, duration ms} pairs ending in
     ''' {0,0}.
     ''' </summary>
-    Private Function makeTone(ByVal mmlText As String)
+    Private Function makeTone(ByVal mmlText As String) As String
         Dim i As Integer
         Dim vl As String = ""
 
@@ -476,8 +473,7 @@ Public Class MainForm
                     If len1 = 0 Then
                         ' 無音(廃止)
                     Else
-                        Dim t As Integer = 1000 * 4 * 60 / tempo / len1
-                        md.len = t
+                        md.len = 1000 * 4 * 60 / tempo / len1
                     End If
                 ElseIf p = 6 Then
                     ' Further digits build multi-digit lengths. For example, "16" at T120 gives
@@ -486,8 +482,7 @@ Public Class MainForm
                     If len1 = 0 Then
                         ' 無音(廃止)
                     Else
-                        Dim t As Integer = 1000 * 4 * 60 / tempo / len1
-                        md.len = t
+                        md.len = 1000 * 4 * 60 / tempo / len1
                     End If
                 ElseIf p = 2 Then
                     'テンポ
