@@ -492,7 +492,7 @@ Public Class MainForm
                     len0 = (len0 * 10) + "0123456789".IndexOf(mtmp)
                 ElseIf p = 8 Then
                     'オクターブ
-                    oct = ("01234567").IndexOf(mtmp)
+                    oct = "01234567".IndexOf(mtmp)
                     If oct < 0 Or oct > 8 Then
                         oct = 4
                     End If
